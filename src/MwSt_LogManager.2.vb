@@ -1,6 +1,6 @@
 Imports CYMENEX.GoliathNet.Managers
 
-Public Class MwSt_LogManager
+Partial Public Class MwSt_LogManager
     Public Const tablename_log = "_mwstupdt_log"
 
     ''' <summary>
@@ -252,7 +252,7 @@ Public Class MwSt_LogManager
     Private Shared Function _mmks_isRollbackExists(tcUpdateSessionId As String) As Boolean
         Dim lReturn As Boolean = False
         ' A rollback row keeps the rolled-back session id in new_string_value.
-        Dim lValue As DataTable = mmks_getLogData("<start_update>", "<end_rollback>")
+        Dim lValue As DataTable = mmks_getLogData("<MwStUpdate>", "<end_rollback>")
         If lValue.Rows.Count > 0 Then
             'Search record with rollback <session_id>
             Dim lRollbackRow As DataRow = (From x In lValue.AsEnumerable()

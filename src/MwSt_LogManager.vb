@@ -3,58 +3,11 @@ Imports CYMENEX.GoliathNet
 Imports Microsoft.VisualBasic.Strings
 
 
-Friend Class MwSt_LogManager
+Partial Public Class MwSt_LogManager
 
     Private Sub New()
         ' leave it empty
     End Sub
-
-    ''' <summary>
-    ''' Create log table if not exists.
-    ''' </summary>
-    Friend Shared Function mmks_createLogTable() As Boolean
-        ' machine and logtime default to the client host name and the server time, so an insert
-        ' only has to supply message.
-        Dim pmks_mwst_log_table As String = " CREATE TABLE logmessages " & _
-                                            " ( id int IDENTITY(1,1)," & _
-                                            " machine varchar(100) DEFAULT HOST_NAME() NOT NULL," & _
-                                            " logtime datetime NOT NULL DEFAULT getdate()," & _
-                                            " processed varchar(60)," & _
-                                            " message nvarchar(max) NOT NULL " & _
-                                            " )"
-
-        Using loCmd As New SqlCommand
-            loCmd.CommandText = pmks_mwst_log_table
-            ' The CREATE runs only when dbo.logmessages is absent in ERPDATA. If it exists, the
-            ' function returns False and skips the checkpoint.
-            Dim _lbSchemaCreated As Boolean = CYMENEX.GoliathNet.MKSSQLDBFunctions.CheckIfDbSchemaExists("ERPDATA", "dbo", "logmessages")
-
-            If _lbSchemaCreated = False Then
-                CYMENEX.GoliathNet.Managers.MKSDBManager.mmks_ExecNonSqlCommand("ERPDATA", loCmd)
-            Else
-                Return False
-            End If
-        End Using
-
-
-        ' Checkpoint errors are swallowed, so the return value depends only on the table step.
-        Try
-            ' make checkpoint on ERPDATA db 
-            Dim pmks_checkpoint_statement As String = "use ERPDATA" & vbCrLf & _
-                                                      "checkpoint"
-
-            Using loCmd As New SqlCommand
-                loCmd.CommandText = pmks_checkpoint_statement
-                CYMENEX.GoliathNet.Managers.MKSDBManager.mmks_ExecNonSqlCommand("ERPDATA", loCmd)
-            End Using
-
-        Catch loEx As Exception
-            ' ignore
-
-        End Try
-
-        Return True
-    End Function
 
     ''' <summary>
     ''' Write a message to Console

@@ -1,12 +1,12 @@
-Imports MKS.GoliathNet
-Imports MKS.GoliathNet.Managers
-Imports MKS.GoliathNet.Managers.MKSTypes
-Imports MKS.GoliathNet.Business
-Imports MKS.GoliathNet.BusinessObjects.ErpData
-Imports MKS.GoliathNet.BusinessObjects.ErpBestbuy
-Imports MKS.GoliathNet.BusinessObjects.ErpSystem
-Imports MKS.GoliathNet.Reflection.Einstellungen
-Imports MKS.GoliathNet.BusinessFunctions.BusinessFunctionsLibrary
+Imports CYMENEX.GoliathNet
+Imports CYMENEX.GoliathNet.Managers
+Imports CYMENEX.GoliathNet.Managers.MKSTypes
+Imports CYMENEX.GoliathNet.Business
+Imports CYMENEX.GoliathNet.BusinessObjects.ErpData
+Imports CYMENEX.GoliathNet.BusinessObjects.ErpBestbuy
+Imports CYMENEX.GoliathNet.BusinessObjects.ErpSystem
+Imports CYMENEX.GoliathNet.Reflection.Einstellungen
+Imports CYMENEX.GoliathNet.BusinessFunctions.BusinessFunctionsLibrary
 Imports MicroFour.StrataFrame.Business
 Imports MicroFour.StrataFrame.Data
 
@@ -315,7 +315,7 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_getActivePrices() As List(Of Integer)
         Dim lnPriceIds As New List(Of Integer)
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
             Using cmd As New SqlClient.SqlCommand
 
 
@@ -355,7 +355,7 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_getArtikelMwstList() As List(Of DataRow)
         Dim rows As New List(Of DataRow)
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.CommandText = "
                 Select artikel.pk_iartnr, 
@@ -823,7 +823,7 @@ Public Class Mwst_UpdateManager
 
         ' Success means a row was updated. Any error, or a missing BUSINESSDEFAULTS row, yields
         ' False.
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.Connection = conn
                 cmd.CommandText = "UPDATE mkseinstellungen SET einst_xml = @tcXML WHERE einst_key = 'BUSINESSDEFAULTS'"
@@ -862,7 +862,7 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_read_businessdefaults_option_xml() As String
         Dim lcValue As String = ""
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.Connection = conn
                 cmd.CommandText = "SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'BUSINESSDEFAULTS'"
@@ -1388,7 +1388,7 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_update_avoption_xml(ByVal tcXML As String) As Boolean
         Dim lnSuccess As Boolean = False
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.Connection = conn
                 cmd.CommandText = "UPDATE mkseinstellungen SET einst_xml = @tcXML WHERE einst_key = 'AVOPTION'"
@@ -1412,7 +1412,7 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_read_avoption_xml() As String
         Dim lcValue As String = ""
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPSYSTEM"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.Connection = conn
                 cmd.CommandText = "SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'AVOPTION'"
@@ -1549,7 +1549,7 @@ Public Class Mwst_UpdateManager
                     ELSE SELECT CAST (0 as bit) AS res
                     ", CInt(tnFakturaType))
 
-        Using conn As New SqlClient.SqlConnection(MKSConfigurationManager.MKSConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
+        Using conn As New SqlClient.SqlConnection(CYMENEXConfigurationManager.CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString("ERPDATA"))
             Using cmd As New SqlClient.SqlCommand
                 cmd.Connection = conn
                 cmd.CommandText = lcSQl
@@ -1908,7 +1908,7 @@ Public Class Mwst_UpdateManager
                     Try
                         _mmks_update_wareneingang(pk)
                     Catch ex As Exception
-                        MwSt_LogManager.mmks_logChanges(waen_kopfBo.TableName, KEYWORD_ERROR, 0, 0, ex.Message)
+                        MwSt_LogManager.mmks_logChanges(waen_kopfBo.TableName, KEYWORD_ERROR, pk, 0, 0, ex.Message)
                     End Try
                 Next
             End If
@@ -2002,7 +2002,7 @@ Public Class Mwst_UpdateManager
         _pmks_update_functions.Add(AddressOf _mmks_update_allg_kontenrahmen)
         _pmks_update_functions.Add(AddressOf _mmks_update_allg_kontierung)
         _pmks_update_functions.Add(AddressOf _mmks_update_artikel_konten)
-        _pmks_update_functions.Add(AddressOf _mmks_rollback_allg_warengruppen_fibu)
+        _pmks_update_functions.Add(AddressOf _mmks_update_allg_warengruppen_fibu)
         _pmks_update_functions.Add(AddressOf _mmks_update_artikel)
         _pmks_update_functions.Add(AddressOf _mmks_update_artikel_preise)
         _pmks_update_functions.Add(AddressOf _mmks_update_bbay_manufacturer)
@@ -2154,7 +2154,7 @@ Public Class Mwst_UpdateManager
         Catch ex As Exception
             MwSt_LogManager.mmks_logChanges(tFunction.Method.Name, KEYWORD_ERROR, 0, ex.Message, "", "Function")
 
-            MKSMessaegeBoxes.MKSMessageBoxOK(ex.Message, "MKS MwSt Aktualisierungsprogramm", MessageBoxIcon.Error)
+            CYMENEXMessaegeBoxes.CYMENEXMessageBoxOK(ex.Message, "MKS MwSt Aktualisierungsprogramm", MessageBoxIcon.Error)
             lSuc = False
         End Try
 
@@ -2180,7 +2180,7 @@ Public Class Mwst_UpdateManager
             MKSAlert.pmks_suspend_alert = False
             _mmks_finish_progress()
         Else
-            MKSMessaegeBoxes.MKSMessageBoxOK("Mwst Optionen wurden nicht angepasst. Konvertierung nicht möglich", "Hinweis", MessageBoxIcon.Information)
+            CYMENEXMessaegeBoxes.CYMENEXMessageBoxOK("Mwst Optionen wurden nicht angepasst. Konvertierung nicht möglich", "Hinweis", MessageBoxIcon.Information)
             _mmks_finish_progress()
         End If
     End Sub

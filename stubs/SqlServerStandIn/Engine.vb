@@ -76,7 +76,7 @@ Public Class Session
                 Try
                     RunOne(stmt, lits, params, r)
                 Catch ex As Exception
-                    r.Err = ex.Message
+                    r.Err = String.Join(" ", ex.Message.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(x) x <> "SQLite error").Distinct())
                     r.Cols = Nothing
                     Exit For
                 End Try

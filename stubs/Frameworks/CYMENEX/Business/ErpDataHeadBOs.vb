@@ -141,10 +141,13 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Property pmks_allow_checkmwst_onsave As Boolean = True
         Public Property pmks_allow_fix_data_onsave As Boolean = True
         Public Property pmks_prevent_generate_stueckliste_onsave As Boolean
-        ''' <summary>Stores the project head this order belongs to, with its positions, partial-invoice
-        ''' positions and this row; alone, just this row.</summary>
+        ''' <summary>Recalculates and stores the project head this order belongs to, with its positions,
+        ''' partial-invoice positions and this row; alone, just this row.</summary>
         Public Function mmks_Save() As SaveUndoResult
-            If mmks_owner IsNot Nothing Then Return mmks_owner.mmks_saveall()
+            If mmks_owner IsNot Nothing Then
+                DirectCast(mmks_owner, projekte_kopfBo).mmks_calculate()
+                Return mmks_owner.mmks_saveall()
+            End If
             Return Save()
         End Function
     End Class

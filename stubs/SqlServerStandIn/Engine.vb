@@ -186,7 +186,7 @@ Public Class Session
         m = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s*\(?\s*(\d+)\s*\)?", RX)
         If m.Success Then s = "SELECT " & m.Groups(1).Value & s.Substring(m.Length) & " LIMIT " & m.Groups(2).Value
         If Regex.IsMatch(s, "^(CREATE|ALTER)\s+TABLE\b", RX) Then
-            s = Regex.Replace(s, "\b(int|integer|bigint)\s+IDENTITY\s*(\(\s*\d+\s*,\s*\d+\s*\))?(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", "INTEGER PRIMARY KEY AUTOINCREMENT", RX)
+            s = Regex.Replace(s, "\b(int|integer|bigint)\s+IDENTITY(\s*\(\s*\d+\s*,\s*\d+\s*\))?(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", "INTEGER PRIMARY KEY AUTOINCREMENT", RX)
             s = Regex.Replace(s, "\b(n?varchar|n?char)\s*\(\s*\d+\s*\)", "$0 COLLATE NOCASE", RX)
             s = Regex.Replace(s, "\b(n?varchar|n?char)\s*\(\s*max\s*\)|\bntext\b", "TEXT COLLATE NOCASE", RX)
             s = Regex.Replace(s, "\bDEFAULT\s+((getdate|host_name)\s*\(\s*\))", "DEFAULT ($1)", RX)

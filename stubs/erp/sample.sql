@@ -73,14 +73,15 @@ INSERT INTO bestell_pos (pk_id, fk_bestnr, fk_iartnr, menge, preis, mwst, erledi
  (2, 1, 2, 3, 20, 7, 0, '2020-03-02T09:00:00'),
  (3, 1, 4, 10, 0.50, 7, 1, '2020-03-02T09:00:00');
 
--- Goods receipt 1: 119.00 + 21.40 = 140.40; position 2 is booked already (fk_kopf_op_detail_id > 0)
+-- Goods receipt 1 (not from order 1, which stays open): 119.00 + 21.40 = 140.40; position 2 is
+-- booked already (fk_kopf_op_detail_id > 0)
 INSERT INTO wareneingangs_proj (pk_proj, erst_dat) VALUES (1, '2020-03-05T10:00:00');
 INSERT INTO wareneingangs_proj_details (pk_id, fk_wae_proj, erledigt) VALUES (1, 1, 0);
 INSERT INTO wareneingangs_kopf (pk_wae_nr, fk_wae_proj, erledigt, versand, mwst_proz_versand, rechnungsbetrag, erst_dat) VALUES
  (1, 1, 0, 0, 19, 140.40, '2020-03-05T10:00:00');
 INSERT INTO wareneingangs_pos (pk_id, fk_wae_nr, fk_bestell_pos_id, fk_iartnr, fk_kopf_op_detail_id, menge, preis, mwst, erst_dat) VALUES
- (1, 1, 1, 1, 0, 1, 100, 19, '2020-03-05T10:00:00'),
- (2, 1, 2, 2, 5, 1, 20, 7, '2020-03-05T10:00:00');
+ (1, 1, 0, 1, 0, 1, 100, 19, '2020-03-05T10:00:00'),
+ (2, 1, 0, 2, 5, 1, 20, 7, '2020-03-05T10:00:00');
 
 -- Project 1: order head 1 (119.00 + 42.80 + shipping 11.90 = 173.70), unprinted invoice head 2
 -- (119.00 + 2.14 = 121.14), partial invoice head 3 (59.50 + 32.10 = 91.60, no debitor OP)

@@ -34,6 +34,8 @@ Public Class Session
     Public Catalog As String
     Public Host As String
     Private Db As SqliteConnection
+    ' SCOPE_IDENTITY(): the key of the last insert into a table with an IDENTITY column, else NULL
+    Private LastIdentity As String = "NULL"
 
     Public Sub New(catalog As String, host As String)
         Me.Host = If(host, "")
@@ -128,6 +130,7 @@ Public Class Session
             If Not isQuery Then
                 Dim n = cmd.ExecuteNonQuery()
                 If r.Command <> 0 Then r.Count = n
+                If verb = "insert" AndAlso n > 0 Then LastIdentity = IdentityOf(s)
                 Return
             End If
             Using rd = cmd.ExecuteReader()
@@ -156,7 +159,7 @@ Public Class Session
                             c = New Col("bit")
                         ElseIf Regex.IsMatch(expr, "^count\s*\(", RX) Then
                             c = New Col("int")
-                        ElseIf Regex.IsMatch(expr, "^last_insert_rowid\(\)$", RX) Then
+                        ElseIf Regex.IsMatch(expr, "^CAST\(\w+ AS scope_identity\)$", RX) Then
                             c = New Col("decimal", 38, 0)
                         End If
                         If Not am.Success AndAlso Not Regex.IsMatch(expr, "^(\w+\.)?\[?\w+\]?$") Then name = ""
@@ -171,6 +174,16 @@ Public Class Session
             End Using
         End Using
     End Sub
+
+    Private Function IdentityOf(insert As String) As String
+        Dim m = Regex.Match(insert, "^INSERT\s+INTO\s+(?:(\w+)\.)?\[?(\w+)\]?", RX)
+        Using cmd = Db.CreateCommand()
+            cmd.CommandText = "SELECT CASE WHEN sql LIKE '%AUTOINCREMENT%' THEN last_insert_rowid() END FROM " &
+                If(m.Groups(1).Success, m.Groups(1).Value, "main") & ".sqlite_master WHERE type = 'table' AND name = '" & m.Groups(2).Value & "' COLLATE NOCASE"
+            Dim v = cmd.ExecuteScalar()
+            Return If(v Is Nothing OrElse IsDBNull(v), "NULL", v.ToString())
+        End Using
+    End Function
 
     ''' <summary>Rewrites one (masked) T-SQL statement into SQLite's dialect.</summary>
     Private Function Translate(t As String) As String
@@ -195,7 +208,7 @@ Public Class Session
         s = Regex.Replace(s, "\bhost_name\s*\(\s*\)", "'" & Host.Replace("'", "''") & "'", RX)
         s = Regex.Replace(s, "\bYEAR\s*\(([^()]*)\)", "CAST(strftime('%Y',$1) AS int)", RX)
         s = Regex.Replace(s, "\b(\w+)\s*=\s*(ROW_NUMBER\s*\(\s*\)\s*OVER\s*\([^()]*\))", "$2 AS $1", RX)
-        s = Regex.Replace(s, "\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", "last_insert_rowid()", RX)
+        s = Regex.Replace(s, "\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", "CAST(" & LastIdentity & " AS scope_identity)", RX)
         s = Regex.Replace(s, "\bISNULL\s*\(", "IFNULL(", RX)
         ' parameter names compare without regard to case
         s = Regex.Replace(s, "@\w+", Function(x) x.Value.ToLowerInvariant())

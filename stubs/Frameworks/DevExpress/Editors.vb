@@ -160,13 +160,34 @@ Namespace DevExpress.XtraEditors
         End Function
     End Class
 
-    ''' <summary>A Label; its Appearance font applies when UseFont is set.</summary>
+    ''' <summary>A Label that sizes itself to its text (Vertical: wraps in its width and grows
+    ''' in height); its Appearance font applies when UseFont is set.</summary>
     Public Class LabelControl
         Inherits Label
+        Private _mode As LabelAutoSizeMode
         Public ReadOnly Property Appearance As New Utils.AppearanceObject
-        Public Property AutoSizeMode As LabelAutoSizeMode
         Public Sub New()
+            AutoSize = True
             AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me)
+        End Sub
+        Public Property AutoSizeMode As LabelAutoSizeMode
+            Get
+                Return _mode
+            End Get
+            Set(value As LabelAutoSizeMode)
+                _mode = value
+                AutoSize = (value = LabelAutoSizeMode.Default OrElse value = LabelAutoSizeMode.Horizontal)
+                FitHeight()
+            End Set
+        End Property
+        Private Sub FitHeight()
+            If _mode = LabelAutoSizeMode.Vertical Then Height = TextRenderer.MeasureText(If(Text = "", " ", Text), Font, New Size(Width, 0), TextFormatFlags.WordBreak).Height + 2
+        End Sub
+        Protected Overrides Sub OnTextChanged(e As EventArgs)
+            MyBase.OnTextChanged(e) : FitHeight()
+        End Sub
+        Protected Overrides Sub OnFontChanged(e As EventArgs)
+            MyBase.OnFontChanged(e) : FitHeight()
         End Sub
     End Class
 

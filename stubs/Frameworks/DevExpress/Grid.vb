@@ -133,7 +133,7 @@ Namespace DevExpress.XtraGrid
         ''' <summary>The DataGridView that shows and edits the rows (public for tests).</summary>
         Public ReadOnly Property DataGridView As New DataGridView With {.Dock = DockStyle.Fill,
             .AutoGenerateColumns = False, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
-            .RowHeadersWidth = 24, .SelectionMode = DataGridViewSelectionMode.CellSelect, .MultiSelect = False,
+            .RowHeadersWidth = 24, .BackgroundColor = SystemColors.Window, .SelectionMode = DataGridViewSelectionMode.CellSelect, .MultiSelect = False,
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells}
         Public ReadOnly Property ViewCollection As New XtraEditors.Controls.ItemList(Of BaseView)
         Public ReadOnly Property RepositoryItems As New XtraEditors.Controls.ItemList(Of XtraEditors.Repository.RepositoryItem)
@@ -202,7 +202,7 @@ Namespace DevExpress.XtraGrid
                 Next
                 Try
                     _bs.Sort = String.Join(",", _view.SortInfo.Where(Function(s) s.Column IsNot Nothing AndAlso props.Find(s.Column.FieldName, True) IsNot Nothing) _
-                        .Select(Function(s) "[" & s.Column.FieldName & "]" & If(s.SortOrder = Data.ColumnSortOrder.Descending, " DESC", "")))
+                        .Select(Function(s) s.Column.FieldName & If(s.SortOrder = Data.ColumnSortOrder.Descending, " DESC", "")))
                 Catch ex As Exception
                 End Try
                 DataGridView.DataSource = _bs

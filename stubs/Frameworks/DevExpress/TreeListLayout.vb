@@ -187,7 +187,7 @@ Namespace DevExpress.XtraLayout
         Public Property TextSize As Size
         Public Property TextVisible As Boolean = True
         Public Property AllowHotTrack As Boolean = True
-        Public Overridable Property Text As String = ""
+        Public Overridable Property Text As String
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit

@@ -135,7 +135,7 @@ Namespace DevExpress.XtraWizard
 
         ' --- the buttons; these Public methods act like a click when the button is enabled ---
         Public Sub ClickNext()
-            If Not _btnNext.Enabled OrElse _selected Is Nothing Then Return
+            If Not _btnNext.Enabled OrElse OnLastPage OrElse _selected Is Nothing Then Return
             CommitEdits()
             Dim e As New WizardCommandButtonClickEventArgs(_selected)
             RaiseEvent NextClick(Me, e)
@@ -161,13 +161,13 @@ Namespace DevExpress.XtraWizard
         End Sub
 
         Public Sub ClickFinish()
-            If _btnFinish.Enabled AndAlso _btnFinish.Visible Then CommitEdits() : RaiseEvent FinishClick(Me, New CancelEventArgs())
+            If _btnFinish.Enabled AndAlso OnLastPage Then CommitEdits() : RaiseEvent FinishClick(Me, New CancelEventArgs())
         End Sub
 
         ''' <summary>Button state for tests: "Back", "Next", "Finish" or "Cancel".</summary>
         Public Function IsButtonEnabled(name As String) As Boolean
             Dim b = ButtonByName(name)
-            Return b.Enabled AndAlso b.Visible
+            Return b.Enabled AndAlso b IsNot If(OnLastPage, _btnNext, _btnFinish)
         End Function
 
         Private Function ButtonByName(name As String) As Button
@@ -193,6 +193,12 @@ Namespace DevExpress.XtraWizard
             End While
         End Sub
 
+        Private ReadOnly Property OnLastPage As Boolean
+            Get
+                Return TypeOf _selected Is CompletionWizardPage
+            End Get
+        End Property
+
         Friend Sub RefreshChrome()
             Dim p = _selected
             _title.Text = If(p Is Nothing, "", p.Text)
@@ -205,11 +211,13 @@ Namespace DevExpress.XtraWizard
             _btnFinish.Visible = last
             _btnFinish.Enabled = last AndAlso p.AllowFinish
             _btnCancel.Enabled = p IsNot Nothing AndAlso p.AllowCancel
+            PlaceButtons()
         End Sub
 
         Private Sub PlaceButtons()
             Dim x = _bar.Width - 12
             For Each b In New Button() {_btnCancel, _btnFinish, _btnNext, _btnBack}
+                If b Is If(OnLastPage, _btnNext, _btnFinish) Then Continue For
                 x -= b.Width
                 b.Location = New Point(x, 9)
                 b.Anchor = AnchorStyles.Top Or AnchorStyles.Right

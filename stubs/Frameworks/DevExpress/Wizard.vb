@@ -69,6 +69,9 @@ Namespace DevExpress.XtraWizard
     ''' <summary>The last page: offers Finish instead of Next.</summary>
     Public Class CompletionWizardPage
         Inherits BaseWizardPage
+        Public Sub New()
+            Text = "Assistent abschließen"
+        End Sub
     End Class
 
     Public Class WizardControl

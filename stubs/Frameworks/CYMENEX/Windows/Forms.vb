@@ -39,23 +39,16 @@ Namespace CYMENEX.GoliathNet.Windows.Forms
             Controls.Add(BackgroundPanel)
         End Sub
 
-        ''' <summary>False disables the close button (for windows created afterwards) and refuses
-        ''' every user or code close of the form; True allows them again.</summary>
+        ''' <summary>False hides the window's close box (ControlBox) and refuses every user or code
+        ''' close of the form; True allows them again.</summary>
         Public Property CloseBox As Boolean
             Get
                 Return _closeBox
             End Get
             Set(value As Boolean)
                 _closeBox = value
+                ControlBox = value
             End Set
-        End Property
-
-        Protected Overrides ReadOnly Property CreateParams As CreateParams
-            Get
-                Dim cp = MyBase.CreateParams
-                If Not _closeBox Then cp.ClassStyle = cp.ClassStyle Or &H200 ' CS_NOCLOSE
-                Return cp
-            End Get
         End Property
 
         Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)

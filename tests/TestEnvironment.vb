@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Data.SqlClient
+Imports CYMENEX.GoliathNet.Managers.CYMENEXConfigurationManager
+
+<Assembly: Apartment(Threading.ApartmentState.STA)>
+
+''' <summary>
+''' Set-up shared by the tests: the SQL Server stand-in on a fresh copy of the sample database (the
+''' port of CYMENEX.Config), the program's per-process caches reset, database reads, and answers to
+''' the dialogs that the program opens.
+''' </summary>
+Public Module TestEnvironment
+
+    Private _pmks_server As Process
+
+    ''' <summary>Restarts the stand-in on a fresh sample database and forgets what the program
+    ''' cached of the previous one.</summary>
+    Public Sub FreshDatabase()
+        StopServer()
+        Dim lcFolder = Path.Combine(Path.GetTempPath(), "telnetra-tests-db")
+        Dim lcExe = Path.Combine(TestContext.CurrentContext.TestDirectory, "SqlServerStandIn.exe")
+        _pmks_server = Process.Start(New ProcessStartInfo("mono", $"""{lcExe}"" 14330 ""{lcFolder}"" --fresh") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        ' The stand-in writes its first line once it listens.
+        If _pmks_server.StandardOutput.ReadLine() Is Nothing Then Throw New InvalidOperationException("the SQL Server stand-in did not start")
+        For Each loType In {GetType(MwSt_LogManager), GetType(Mwst_UpdateManager)}
+            For Each loField In loType.GetFields(BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+                If Not loField.IsLiteral AndAlso Not loField.IsInitOnly Then loField.SetValue(Nothing, Nothing)
+            Next
+        Next
+    End Sub
+
+    Public Sub StopServer()
+        If _pmks_server IsNot Nothing AndAlso Not _pmks_server.HasExited Then
+            _pmks_server.Kill()
+            _pmks_server.WaitForExit()
+        End If
+        _pmks_server = Nothing
+    End Sub
+
+    Public Function Query(tcSql As String, Optional tcDatabase As String = "ERPDATA") As DataTable
+        Dim loTable As New DataTable
+        Using loAdapter As New SqlDataAdapter(tcSql, CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString(tcDatabase))
+            loAdapter.Fill(loTable)
+        End Using
+        Return loTable
+    End Function
+
+    Public Function Scalar(tcSql As String, Optional tcDatabase As String = "ERPDATA") As Object
+        Dim loTable = Query(tcSql, tcDatabase)
+        Return If(loTable.Rows.Count = 0, Nothing, loTable.Rows(0)(0))
+    End Function
+
+    Public Sub Execute(tcSql As String, Optional tcDatabase As String = "ERPDATA")
+        Using loConnection As New SqlConnection(CYMENEXConfigurationManager.mmks_GetAndReplaceConnectionString(tcDatabase))
+            loConnection.Open()
+            Using loCommand As New SqlCommand(tcSql, loConnection)
+                loCommand.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Runs the action while every dialog that opens is answered: a message box is read
+    ''' and closed with the given answer, other dialogs are handed to tvAnswer. Returns the message
+    ''' texts in the order they appeared.</summary>
+    Public Function AnswerDialogs(toAction As Action, Optional toAnswer As DialogResult = DialogResult.OK, Optional tvAnswer As Action(Of Form) = Nothing) As List(Of String)
+        Dim laMessages As New List(Of String)
+        Dim loTimer As New Timer With {.Interval = 50}
+        AddHandler loTimer.Tick, Sub()
+                                     For Each loForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                         If Not loForm.Modal OrElse Not loForm.Visible Then Continue For
+                                         Dim laLabel = loForm.Controls.Find("lblMessage", False)
+                                         If laLabel.Length > 0 Then
+                                             laMessages.Add(laLabel(0).Text)
+                                             loForm.DialogResult = toAnswer
+                                         ElseIf tvAnswer IsNot Nothing Then
+                                             tvAnswer(loForm)
+                                         End If
+                                     Next
+                                 End Sub
+        loTimer.Start()
+        Try
+            toAction()
+        Finally
+            loTimer.Stop()
+            loTimer.Dispose()
+        End Try
+        Return laMessages
+    End Function
+
+End Module

@@ -23,6 +23,12 @@ Public Module TestEnvironment
         _pmks_server = Process.Start(New ProcessStartInfo("mono", $"""{lcExe}"" 14330 ""{lcFolder}"" --fresh") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         ' The stand-in writes its first line once it listens.
         If _pmks_server.StandardOutput.ReadLine() Is Nothing Then Throw New InvalidOperationException("the SQL Server stand-in did not start")
+        FreshCaches()
+    End Sub
+
+    ''' <summary>Forgets what the program read once per process (log markers, exclusion table),
+    ''' as a new start of the program would.</summary>
+    Public Sub FreshCaches()
         For Each loType In {GetType(MwSt_LogManager), GetType(Mwst_UpdateManager)}
             For Each loField In loType.GetFields(BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                 If Not loField.IsLiteral AndAlso Not loField.IsInitOnly Then loField.SetValue(Nothing, Nothing)

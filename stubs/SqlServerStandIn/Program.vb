@@ -49,6 +49,7 @@ Module Program
         Dim ses As Session = Nothing
         Try
             Using client
+                client.NoDelay = True
                 Dim ns = client.GetStream()
                 Do
                     Dim type As Integer

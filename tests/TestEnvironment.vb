@@ -95,3 +95,61 @@ Public Module TestEnvironment
     End Function
 
 End Module
+
+''' <summary>
+''' Runs of the program's parts that many tests share.
+''' </summary>
+Public Module ProgramRuns
+
+    ''' <summary>The accounts page on a form of its own, shown, so that its Load fills it.</summary>
+    Public Function ShowAccountsPage() As MwSt_KontenWizard
+        Dim loPage As New MwSt_KontenWizard With {.Dock = DockStyle.Fill}
+        Dim loForm As New Form With {.Size = New Size(1100, 600)}
+        loForm.Controls.Add(loPage)
+        loForm.Show()
+        Application.DoEvents()
+        Return loPage
+    End Function
+
+    Public Sub ClosePage(toPage As MwSt_KontenWizard)
+        toPage.FindForm().Dispose()
+    End Sub
+
+    ''' <summary>An update as MainForm starts it, from (key id, new rate) pairs, with the accounts
+    ''' page made and filled first. Returns the messages shown.</summary>
+    Public Function RunUpdate(tnYear As Integer, ParamArray taPairs As Decimal()) As List(Of String)
+        ClosePage(ShowAccountsPage())
+        Return RunManager(Sub(loManager)
+                              loManager.pmks_datarange_year = tnYear
+                              loManager.mmks_update(KeyPairs(taPairs), False)
+                          End Sub)
+    End Function
+
+    Public Function KeyPairs(ParamArray taPairs As Decimal()) As List(Of MwSt_Pair)
+        Dim laPairs As New List(Of MwSt_Pair)
+        For i = 0 To taPairs.Length - 1 Step 2
+            Dim lnOld = CDec(Scalar($"SELECT mwstproz FROM allg_mwstkey WHERE pk_id = {CInt(taPairs(i))}"))
+            laPairs.Add(MwSt_Pair.mmks_Create(MwSt_Item.mmks_Create(CInt(taPairs(i)), lnOld), MwSt_Item.mmks_Create(0, taPairs(i + 1))))
+        Next
+        Return laPairs
+    End Function
+
+    Public Function RunManager(tvRun As Action(Of Mwst_UpdateManager)) As List(Of String)
+        Dim laMessages = AnswerDialogs(Sub() tvRun(New Mwst_UpdateManager))
+        FreshCaches()
+        Return laMessages
+    End Function
+
+    ''' <summary>A rollback of the last run through MainForm, as the user starts it.</summary>
+    Public Function RunRollback() As List(Of String)
+        Using loForm As New MainForm
+            loForm.Show()
+            Assert.IsTrue(loForm.chkRollbackUpdate.Checked, "rollback offered")
+            Dim laMessages = AnswerDialogs(Sub() loForm.WizardControl1.ClickNext())
+            loForm.CloseBox = True
+            FreshCaches()
+            Return laMessages
+        End Using
+    End Function
+
+End Module

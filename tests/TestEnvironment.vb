@@ -153,3 +153,18 @@ Public Module ProgramRuns
     End Function
 
 End Module
+
+''' <summary>
+''' Answers to the file dialogs (Mono's WinForms Save As/Open dialog).
+''' </summary>
+Public Module FileDialogs
+
+    ''' <summary>Types the file name into the dialog and presses Save or Open.</summary>
+    Public Function ChooseFile(tcFile As String) As Action(Of Form)
+        Return Sub(loDialog)
+                   loDialog.Controls.OfType(Of ComboBox)().First(Function(x) x.GetType() Is GetType(ComboBox) AndAlso Not x.Text.Contains("*")).Text = tcFile
+                   loDialog.Controls.OfType(Of Button)().First(Function(x) x.Text = "Save" OrElse x.Text = "Open").PerformClick()
+               End Sub
+    End Function
+
+End Module

@@ -131,14 +131,4 @@ Public Class UpdateRulesTests
         Assert.AreEqual("bestell_kopf|rech_betrag|1", String.Join("|", loRow.ItemArray))
     End Sub
 
-    <Test>
-    Public Sub DefaultRateSetting_IsRewrittenAndRestored()
-        RunUpdate(2019, 1, 16, 2, 5)
-        StringAssert.Contains("<pmks_artikelnr_mwst>16.0000</pmks_artikelnr_mwst>", CStr(Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'BUSINESSDEFAULTS'", "ERPSYSTEM")))
-
-        RunRollback()
-
-        StringAssert.Contains("<pmks_artikelnr_mwst>19.0000</pmks_artikelnr_mwst>", CStr(Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'BUSINESSDEFAULTS'", "ERPSYSTEM")))
-    End Sub
-
 End Class

@@ -11,13 +11,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Sub New()
             MyBase.New("allg_mwstkey", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwstproz As Decimal
             Get
@@ -27,13 +24,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwstproz") = value
             End Set
         End Property
-        Public Property kennung As String
+        Public ReadOnly Property kennung As String
             Get
                 Return Fld(Of String)("kennung")
             End Get
-            Set(value As String)
-                Me("kennung") = value
-            End Set
         End Property
         Public Property standard As Boolean
             Get
@@ -78,13 +72,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 If col.ColumnName <> PrimaryKeyField Then CurrentRow.Item(col) = source.Item(col)
             Next
         End Sub
-        Public Property pk_konto_id As Integer
+        Public ReadOnly Property pk_konto_id As Integer
             Get
                 Return Fld(Of Integer)("pk_konto_id")
             End Get
-            Set(value As Integer)
-                Me("pk_konto_id") = value
-            End Set
         End Property
         Public Property konto As String
             Get
@@ -157,37 +148,25 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Sub New()
             MyBase.New("artikel_preise", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
-        Public Property fk_iartnr As Integer
+        Public ReadOnly Property fk_iartnr As Integer
             Get
                 Return Fld(Of Integer)("fk_iartnr")
             End Get
-            Set(value As Integer)
-                Me("fk_iartnr") = value
-            End Set
         End Property
-        Public Property preis_net As Decimal
+        Public ReadOnly Property preis_net As Decimal
             Get
                 Return Fld(Of Decimal)("preis_net")
             End Get
-            Set(value As Decimal)
-                Me("preis_net") = value
-            End Set
         End Property
-        Public Property preis_brut As Decimal
+        Public ReadOnly Property preis_brut As Decimal
             Get
                 Return Fld(Of Decimal)("preis_brut")
             End Get
-            Set(value As Decimal)
-                Me("preis_brut") = value
-            End Set
         End Property
     End Class
 

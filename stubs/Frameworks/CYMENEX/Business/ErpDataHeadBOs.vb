@@ -19,13 +19,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Function mmks_save() As SaveUndoResult
             Return mmks_saveall()
         End Function
-        Public Property pk_bestnr As Integer
+        Public ReadOnly Property pk_bestnr As Integer
             Get
                 Return Fld(Of Integer)("pk_bestnr")
             End Get
-            Set(value As Integer)
-                Me("pk_bestnr") = value
-            End Set
         End Property
         Public Property rech_betrag As Decimal
             Get
@@ -50,13 +47,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Sub New()
             MyBase.New("bestell_pos", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwst As Decimal
             Get
@@ -66,13 +60,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwst") = value
             End Set
         End Property
-        Public Property erledigt As Boolean
+        Public ReadOnly Property erledigt As Boolean
             Get
                 Return Fld(Of Boolean)("erledigt")
             End Get
-            Set(value As Boolean)
-                Me("erledigt") = value
-            End Set
         End Property
     End Class
 
@@ -99,13 +90,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
             End If
             Return cache
         End Function
-        Public Property pk_kopf_id As Integer
+        Public ReadOnly Property pk_kopf_id As Integer
             Get
                 Return Fld(Of Integer)("pk_kopf_id")
             End Get
-            Set(value As Integer)
-                Me("pk_kopf_id") = value
-            End Set
         End Property
         Public Property rechnungsbetrag As Decimal
             Get
@@ -123,13 +111,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwst_proz_versand") = value
             End Set
         End Property
-        Public Property is_printed As Boolean
+        Public ReadOnly Property is_printed As Boolean
             Get
                 Return Fld(Of Boolean)("is_printed")
             End Get
-            Set(value As Boolean)
-                Me("is_printed") = value
-            End Set
         End Property
     End Class
 
@@ -164,13 +149,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Return projekte_kopfBo.mmks_headOf(Me, _head)
             End Get
         End Property
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwst As Decimal
             Get
@@ -180,21 +162,15 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwst") = value
             End Set
         End Property
-        Public Property pos_typ As Integer
+        Public ReadOnly Property pos_typ As Integer
             Get
                 Return Fld(Of Integer)("pos_typ")
             End Get
-            Set(value As Integer)
-                Me("pos_typ") = value
-            End Set
         End Property
-        Public Property rec_id As String
+        Public ReadOnly Property rec_id As String
             Get
                 Return Fld(Of String)("rec_id")
             End Get
-            Set(value As String)
-                Me("rec_id") = value
-            End Set
         End Property
         Public Overrides Sub Dispose()
             If _head IsNot Nothing Then _head.Dispose()
@@ -222,13 +198,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
             Next
             If Count > 0 Then pmks_projekte_kopfBO.mmks_calculate()
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwst As Decimal
             Get
@@ -238,13 +211,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwst") = value
             End Set
         End Property
-        Public Property pos_typ As Integer
+        Public ReadOnly Property pos_typ As Integer
             Get
                 Return Fld(Of Integer)("pos_typ")
             End Get
-            Set(value As Integer)
-                Me("pos_typ") = value
-            End Set
         End Property
         Public Overrides Sub Dispose()
             If _head IsNot Nothing Then _head.Dispose()
@@ -264,13 +234,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Function mmks_save() As SaveUndoResult
             Return mmks_saveall()
         End Function
-        Public Property pk_kopf_id As Integer
+        Public ReadOnly Property pk_kopf_id As Integer
             Get
                 Return Fld(Of Integer)("pk_kopf_id")
             End Get
-            Set(value As Integer)
-                Me("pk_kopf_id") = value
-            End Set
         End Property
         Public Property rechnungsbetrag As Decimal
             Get
@@ -287,13 +254,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Sub New()
             MyBase.New("techniker_pos", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwst As Decimal
             Get
@@ -317,13 +281,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Function mmks_save() As SaveUndoResult
             Return mmks_saveall()
         End Function
-        Public Property pk_wae_nr As Integer
+        Public ReadOnly Property pk_wae_nr As Integer
             Get
                 Return Fld(Of Integer)("pk_wae_nr")
             End Get
-            Set(value As Integer)
-                Me("pk_wae_nr") = value
-            End Set
         End Property
         Public Property rechnungsbetrag As Decimal
             Get
@@ -348,13 +309,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
         Public Sub New()
             MyBase.New("wareneingangs_pos", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property mwst As Decimal
             Get
@@ -364,13 +322,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpData
                 Me("mwst") = value
             End Set
         End Property
-        Public Property fk_kopf_op_detail_id As Integer
+        Public ReadOnly Property fk_kopf_op_detail_id As Integer
             Get
                 Return Fld(Of Integer)("fk_kopf_op_detail_id")
             End Get
-            Set(value As Integer)
-                Me("fk_kopf_op_detail_id") = value
-            End Set
         End Property
     End Class
 

@@ -10,13 +10,10 @@ Namespace CYMENEX.GoliathNet.BusinessObjects.ErpBestbuy
         Public Sub New()
             MyBase.New("bbay_manufacturer", "pk_id")
         End Sub
-        Public Property pk_id As Integer
+        Public ReadOnly Property pk_id As Integer
             Get
                 Return Fld(Of Integer)("pk_id")
             End Get
-            Set(value As Integer)
-                Me("pk_id") = value
-            End Set
         End Property
         Public Property manufacturer_mwst As Decimal
             Get

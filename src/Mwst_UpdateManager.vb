@@ -583,9 +583,9 @@ Public Class Mwst_UpdateManager
             Dim index As Integer = 0
 
             ' The early return above guarantees at least one id, so the IN list is never empty.
-            ' Limiting the update to the new keys leaves the rows of the old keys on their
-            ' accounts.
-            Dim lcMwstKeys As String = String.Join(",", pmks_MwStPairs.Select(Function(c) c.pmks_new_mwst.pmks_id))
+            ' Limiting the update to the new keys of all pairs, referenced ones included, leaves
+            ' the rows of the old keys on their accounts.
+            Dim lcMwstKeys As String = String.Join(",", pmks_MwStPairsFull.Select(Function(c) c.pmks_new_mwst.pmks_id))
 
             For Each row As DataRow In table.Rows
 
@@ -1036,7 +1036,7 @@ Public Class Mwst_UpdateManager
             Dim index As Integer = 0
 
             ' Never empty here, for the same reason as in the standard kontierung step.
-            Dim lcMwstKeys As String = String.Join(",", pmks_MwStPairs.Select(Function(c) c.pmks_new_mwst.pmks_id))
+            Dim lcMwstKeys As String = String.Join(",", pmks_MwStPairsFull.Select(Function(c) c.pmks_new_mwst.pmks_id))
 
             For Each row As DataRow In table.Rows
                 sql = String.Format("UPDATE artikel_konten

@@ -41,6 +41,21 @@ Public Class UpdateRulesTests
     End Sub
 
     <Test>
+    Public Sub AccountMapping_MovesTheNewKeysOfReferencedPairsToo()
+        ClosePage(ShowAccountsPage())
+        Execute("UPDATE _mwstupdt_konto_translate SET new_konto = '3420' WHERE old_konto = '3400'")
+
+        ' D 19 % leads the old rate; the K 19 % pair hangs off it.
+        RunUpdate(2019, 1, 20, 4, 20)
+
+        Dim lnNewK = CInt(Scalar("SELECT pk_id FROM allg_mwstkey WHERE kennung = 'K' AND mwstproz = 20"))
+        For Each lcTable In {"allg_kontierung", "artikel_konten"}
+            Assert.AreEqual("3420", Scalar($"SELECT konto FROM {lcTable} WHERE fk_allg_mwstkey_id = {lnNewK}"), lcTable)
+            Assert.AreEqual("3400", Scalar($"SELECT konto FROM {lcTable} WHERE fk_allg_mwstkey_id = 4"), lcTable)
+        Next
+    End Sub
+
+    <Test>
     Public Sub Rollback_KeepsAReusedKeyAndDeletesACreatedOne()
         Execute("INSERT INTO allg_mwstkey (kennung, mwstproz, standard, aktiv, steuersatz, fibukey) VALUES ('D', 16, 0, 0, 3, '4')")
         RunUpdate(2019, 1, 16, 2, 5)

@@ -239,11 +239,12 @@ Partial Public Class MwSt_LogManager
 
     Private Shared Function _mmks_isfix_exists(tnEndUpdatePkId As Integer) As Boolean
         Dim lReturn As Boolean = False
-        ' Only the earliest start_fix row, by erst_dat, is compared.
+        ' Every start_fix row is compared, so a fix after the update counts even when an
+        ' earlier one exists.
         Dim lValue As DataTable = mmks_getLogData("<MwStFix>", "<start_fix>")
         If lValue.Rows.Count > 0 Then
-            'id of first fix must be greater than id of update end
-            lReturn = CType(lValue.Rows(0).Item("pk_id"), Integer) > tnEndUpdatePkId
+            'id of a fix must be greater than id of update end
+            lReturn = lValue.AsEnumerable().Any(Function(x) CType(x.Item("pk_id"), Integer) > tnEndUpdatePkId)
 
         End If
         Return lReturn
@@ -305,7 +306,7 @@ Partial Public Class MwSt_LogManager
                         lConn.Open()
                         lCmd.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        Throw
                     Finally
                         If lConn.State = ConnectionState.Open Then
                             lConn.Close()

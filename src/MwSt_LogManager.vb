@@ -17,12 +17,12 @@ Partial Public Class MwSt_LogManager
         Using loConnection As New SqlConnection(pmks_ERPDATAConnectionString)
             Const lck_resource = "===================== "
             loConnection.Open()
-            Dim pmks_comtrans As String = " bestbuy" + " " + " BEGIN TRANSACTION "
+            Dim pmks_comtrans As String = " BEGIN TRANSACTION " + " " + " bestbuy"
             Dim loCommand As SqlCommand = New SqlCommand(pmks_comtrans, loConnection)
             Dim loReader As SqlDataReader = loCommand.ExecuteReader()
             loReader.Close()
 
-            Dim pmks_comInsert As String = " INSERT INTO processmessages " + "(stretch) VALUES (@toMessage) "
+            Dim pmks_comInsert As String = " INSERT INTO logmessages " + "(message) VALUES (@toMessage) "
             loCommand = New SqlCommand(pmks_comInsert, loConnection)
             ' The stored text carries the separator prefix, while the console gets the bare
             ' message.
@@ -31,7 +31,7 @@ Partial Public Class MwSt_LogManager
             loCommand.ExecuteNonQuery()
 
 
-            Dim pmks_comupdate As String = "commit " + " bestbuy"
+            Dim pmks_comupdate As String = "commit transaction " + " bestbuy"
             loCommand = New SqlCommand(pmks_comupdate, loConnection)
             Dim mksreader As SqlDataReader = loCommand.ExecuteReader()
             mksreader.Close()

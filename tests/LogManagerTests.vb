@@ -19,6 +19,9 @@ Public Class LogManagerTests
         Assert.IsFalse(MwSt_LogManager.mmks_isPreviousInstallationExists(), "no log yet")
         Assert.IsFalse(MwSt_LogManager.mmks_isRollbackPossible())
 
+        ' A fix before the update leaves its rollback possible.
+        MwSt_LogManager.mmks_initializeLogTable()
+        MwSt_LogManager.mmks_logChanges(Mwst_UpdateManager.KEYWORD_MWSTFIX, Mwst_UpdateManager.KEYWORD_START_FIX, 0, "fix", "")
         RunUpdate(2019, 1, 16)
         Assert.IsTrue(MwSt_LogManager.mmks_isPreviousInstallationExists())
         Assert.IsTrue(MwSt_LogManager.mmks_isRollbackPossible())
@@ -28,6 +31,23 @@ Public Class LogManagerTests
         FreshCaches()
         Assert.IsTrue(MwSt_LogManager.mmks_isPreviousInstallationExists())
         Assert.IsFalse(MwSt_LogManager.mmks_isRollbackPossible())
+    End Sub
+
+    <Test>
+    Public Sub WriteMessage_StoresTheMessageInTheLogMessagesTable()
+        Execute("CREATE TABLE logmessages (id int IDENTITY(1,1), machine varchar(100) DEFAULT HOST_NAME() NOT NULL, logtime datetime NOT NULL DEFAULT getdate(), processed varchar(60), message nvarchar(max) NOT NULL)")
+
+        MwSt_LogManager.mmks_write_message("Update beendet")
+
+        Assert.AreEqual("===================== Update beendet", Scalar("SELECT message FROM logmessages"))
+    End Sub
+
+    <Test>
+    Public Sub LogChanges_ThatCannotBeWritten_Throw()
+        MwSt_LogManager.mmks_initializeLogTable()
+        Execute("DROP TABLE _mwstupdt_log")
+
+        Assert.Throws(Of SqlClient.SqlException)(Sub() MwSt_LogManager.mmks_logChanges("t", "f", 1, 1D, 2D))
     End Sub
 
     <Test>

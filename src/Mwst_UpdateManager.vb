@@ -631,9 +631,9 @@ Public Class Mwst_UpdateManager
         Dim nBaseMainPk As Integer = _mmks_clone_main_pair(toMwstPars)
 
         For Each mwstPair In toMwstPars
-            ' The key already cloned as main pair is skipped so it is neither cloned nor listed
-            ' twice.
-            If mwstPair.pmks_old_mwst.pmks_id = nBaseMainPk Then Continue For
+            ' The keys already cloned as main pairs are skipped so they are neither cloned nor
+            ' listed twice.
+            If pmks_MwStPairs.Contains(mwstPair) Then Continue For
 
             If mmks_clone_pair(mwstPair) Then
                 Dim pair As MwSt_Pair = pmks_MwStPairs.Where(Function(x) x.pmks_old_mwst.pmks_value = mwstPair.pmks_old_mwst.pmks_value).FirstOrDefault
@@ -846,13 +846,14 @@ Public Class Mwst_UpdateManager
 
 
     ''' <summary>
-    ''' Both tags must be present, with the opening tag first. Otherwise the Substring arguments go
-    ''' negative and the call throws. The tag is rebuilt around the extracted value so the result is
-    ''' exactly the text that Replace searches for later.
+    ''' Both tags must be present, with the opening tag first. Otherwise the result is empty and the
+    ''' caller leaves the settings alone. The tag is rebuilt around the extracted value so the result
+    ''' is exactly the text that Replace searches for later.
     ''' </summary>
     Private Function _mmks_read_mwstcounter_xml(ByVal tcXML As String) As String
         Dim nStart As Integer = tcXML.IndexOf("<pmks_artikelnr_mwst>")
         Dim nEnd As Integer = tcXML.IndexOf("</pmks_artikelnr_mwst>")
+        If nStart < 0 OrElse nEnd < nStart Then Return ""
 
         Dim lcValue As String = tcXML.Substring(nStart + "<pmks_artikelnr_mwst>".Length, nEnd - nStart - "<pmks_artikelnr_mwst>".Length)
 
@@ -1123,7 +1124,7 @@ Public Class Mwst_UpdateManager
                     Try
                         _mmks_update_bestellung(pk)
                     Catch ex As Exception
-                        MwSt_LogManager.mmks_logChanges(loBestell_kopf.TableName, KEYWORD_ERROR, loBestell_kopf.pk_bestnr, 0, 0, ex.Message)
+                        MwSt_LogManager.mmks_logChanges(loBestell_kopf.TableName, KEYWORD_ERROR, pk, 0, 0, ex.Message)
                     End Try
                 Next
             End If
@@ -1621,7 +1622,11 @@ Public Class Mwst_UpdateManager
 
                         _mmks_change_progress2(index, count)
                         _mmks_change_message2(String.Format("{0} von {1}", index, count))
-                        _mmks_update_projekte_abschlag_kopf(pk)
+                        Try
+                            _mmks_update_projekte_abschlag_kopf(pk)
+                        Catch ex As Exception
+                            MwSt_LogManager.mmks_logChanges(projekte_position_abschlagBO.TableName, KEYWORD_ERROR, pk, 0, 0, ex.Message)
+                        End Try
                     Next
                 End If
             End Using
@@ -2170,7 +2175,7 @@ Public Class Mwst_UpdateManager
             ' caught inside _mmks_exec_function, so the restore is always reached.
             MKSAlert.pmks_suspend_alert = True
             For index = 0 To toFunctionList.Count - 1
-                _mmks_change_progress1(index + 1, _pmks_update_functions.Count)
+                _mmks_change_progress1(index + 1, toFunctionList.Count)
                 If Not _mmks_exec_function(toFunctionList(index)) Then
                     ' An update stops at the first failed step, and a rollback continues with the
                     ' remaining steps.

@@ -41,6 +41,16 @@ Public Class UpdateRulesTests
     End Sub
 
     <Test>
+    Public Sub Pairs_OfTwoStandardDebitorKeys_AreEachClonedOnce()
+        Execute("UPDATE allg_mwstkey SET standard = 1 WHERE pk_id = 2")
+
+        RunUpdate(2019, 1, 20, 2, 8)
+
+        Assert.AreEqual("7:True,8:True", String.Join(",", Query("SELECT pk_id, standard FROM allg_mwstkey WHERE pk_id > 6 ORDER BY pk_id").AsEnumerable().Select(Function(x) $"{x(0)}:{x(1)}")))
+        Assert.AreEqual(2, Scalar("SELECT COUNT(*) FROM _mwstupdt_log WHERE tablename = 'allg_mwstkey' AND fieldname = 'pk_id'"))
+    End Sub
+
+    <Test>
     Public Sub AccountMapping_MovesTheNewKeysOfReferencedPairsToo()
         ClosePage(ShowAccountsPage())
         Execute("UPDATE _mwstupdt_konto_translate SET new_konto = '3420' WHERE old_konto = '3400'")
@@ -117,6 +127,39 @@ Public Class UpdateRulesTests
         Assert.IsNotEmpty(laSeen)
         StringAssert.Contains("<pmks_mwst_counter>100</pmks_mwst_counter>", laSeen(0))
         Assert.AreEqual(lcOriginal, Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'AVOPTION'", "ERPSYSTEM"))
+    End Sub
+
+    <Test>
+    Public Sub DefaultRateSetting_WithoutItsTag_IsLeftAsItIs()
+        Const lcXml = "<businessdefaults><pmks_waehrung>EUR</pmks_waehrung></businessdefaults>"
+        Execute($"UPDATE mkseinstellungen SET einst_xml = '{lcXml}' WHERE einst_key = 'BUSINESSDEFAULTS'", "ERPSYSTEM")
+
+        RunUpdate(2019, 1, 16)
+
+        Assert.AreEqual(lcXml, Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'BUSINESSDEFAULTS'", "ERPSYSTEM"))
+        Assert.AreEqual(16D, Dec("SELECT mwst FROM artikel WHERE pk_iartnr = 1"), "the update went on")
+    End Sub
+
+    <Test>
+    Public Sub FailingHead_IsLoggedWithItsIdAndItsStepGoesOn()
+        Dim lcOriginal = CStr(Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'AVOPTION'", "ERPSYSTEM"))
+        Dim lcStep As String = ""
+        ClosePage(ShowAccountsPage())
+        ' Once a step has chosen its heads, a table the head loads is gone: the order's positions,
+        ' the partial invoice's project.
+        RunManager(Sub(loManager)
+                       AddHandler loManager.emks_onProgressMessage1, Sub(x) lcStep = x
+                       AddHandler loManager.emks_onProgressMessage2, Sub(x)
+                                                                         If lcStep.StartsWith("Aktualisiere Bestellungen") Then Execute("DROP TABLE IF EXISTS bestell_pos")
+                                                                         If lcStep.StartsWith("Aktualisiere Abschlagsrechnungen") Then Execute("DROP TABLE IF EXISTS projekte_av")
+                                                                     End Sub
+                       loManager.mmks_update(KeyPairs(1, 16), False)
+                   End Sub)
+
+        Assert.AreEqual(1, Scalar("SELECT primarykey_value FROM _mwstupdt_log WHERE tablename = 'bestell_kopf' AND fieldname = '<Fehler>'"))
+        Assert.AreEqual(3, Scalar("SELECT primarykey_value FROM _mwstupdt_log WHERE tablename = 'projekte_position_abschlag' AND fieldname = '<Fehler>'"))
+        Assert.AreEqual(lcOriginal, Scalar("SELECT einst_xml FROM mkseinstellungen WHERE einst_key = 'AVOPTION'", "ERPSYSTEM"), "AV counter restored")
+        Assert.AreEqual(114.2D, Dec("SELECT rechnungsbetrag FROM techniker_kopf"), "later steps ran")
     End Sub
 
     <Test>

@@ -21,6 +21,7 @@ Public NotInheritable Class AppMain
 
 
     Private Shared _IsLoginFormShown As Boolean = False
+    Private Shared _HiddenAuthorizationTried As Boolean = False
     Private Shared _LoginDelayTimer As System.Threading.Timer
     Private Shared _DomainNames As String()
     Private Shared _LoginFormType As Type = GetType(MicroFour.StrataFrame.Security.LoginForm)
@@ -115,7 +116,7 @@ Public NotInheritable Class AppMain
 
                 If MicroFour.StrataFrame.Security.SecurityBasics.CurrentUser.IsAdministrator = False Then
 
-                    CYMENEXMessageBoxOK("Authentifizierung", "Der Benutzer muss über Administratorrechte verfügen", MessageBoxIcon.Exclamation)
+                    CYMENEXMessageBoxOK("Der Benutzer muss über Administratorrechte verfügen", "Authentifizierung", MessageBoxIcon.Exclamation)
                     ' 0 is neither constant, so the loop asks again and a different user can sign
                     ' in.
                     pmks_login_success = 0
@@ -172,16 +173,17 @@ Public NotInheritable Class AppMain
     End Sub
 
     ''' <summary>
-    ''' Returns the hidden-authorization result when it is enabled and not negative. Otherwise it
-    ''' returns the status set by the login dialog.
+    ''' Returns the hidden-authorization result of the first call when it is enabled and not
+    ''' negative. Otherwise, and on every later call, it returns the status set by the login dialog.
     ''' </summary>
     Public Shared Function MMKS_DisplayLoginandAuthUser()
 
         Dim CYMENEX_login_success As Integer = 0
-        ' Starting at -1 means the dialog is shown when hidden authorization is disabled or
-        ' returns a negative value.
+        ' Starting at -1 means the dialog is shown when hidden authorization is disabled, was
+        ' tried already or returns a negative value.
         Dim _Result As Integer = -1
-        If CYMENEXConfigurationManager.mmks_IsHiddenAuthorizationEnabled() Then
+        If CYMENEXConfigurationManager.mmks_IsHiddenAuthorizationEnabled() AndAlso Not _HiddenAuthorizationTried Then
+            _HiddenAuthorizationTried = True
             _Result = CYMENEXBaseLoginForm.mmks_login()
         End If
         If _Result < 0 Then
@@ -197,6 +199,7 @@ Public NotInheritable Class AppMain
             SyncLock _LoginLock
                 _IsLoginFormShown = False
                 CYMENEX_login_success = _CurrentLoginForm.pmks_login_status
+                _CurrentLoginForm.Dispose()
                 Return CYMENEX_login_success
             End SyncLock
 

@@ -46,6 +46,9 @@ Public Class StartTests
             Dim laMessages = AnswerDialogs(Sub() Assert.AreEqual(1, AppMain.MMKS_DisplayLoginandAuthUser()))
             Assert.IsEmpty(laMessages, "no dialog with hidden authorization")
             Assert.IsTrue(SecurityBasics.CurrentUser.IsAdministrator)
+            ' The start asks again after a non-administrator or a failed sign-in: then the dialog comes.
+            Assert.AreEqual(1, SignInWith("clerk", "clerk"))
+            Assert.IsFalse(SecurityBasics.CurrentUser.IsAdministrator, "signed in through the dialog")
         Finally
             File.WriteAllText(_pmks_config, lcOriginal)
         End Try

@@ -162,8 +162,8 @@ Public NotInheritable Class AppMain
     End Sub
 
     Private Shared Sub UnhandledExceptionFound(ByVal e As UnhandledExceptionFoundEventArgs)
-        Dim CYMENEXErrorHandler As New CYMENEXErrorHandler(e)
-        Dim dr As DialogResult = CYMENEXErrorHandler.ShowDialog()
+        Dim loErrorHandler As New CYMENEXErrorHandler(e)
+        Dim dr As DialogResult = loErrorHandler.ShowDialog()
         ' Only Abort ends the application. Any other choice marks the exception handled and
         ' carries on.
         If dr = Windows.Forms.DialogResult.Abort = True Then
@@ -190,9 +190,9 @@ Public NotInheritable Class AppMain
             ' The lock covers only the shared login fields. ShowDialog runs outside it, so the
             ' lock is not held while the modal form is open.
             SyncLock _LoginLock
-                Dim mmks_CYMENEXBaseLoginform As New CYMENEXBaseLoginForm
-                mmks_CYMENEXBaseLoginform.ShowDomainBox = False
-                _CurrentLoginForm = mmks_CYMENEXBaseLoginform
+                Dim loLoginForm As New CYMENEXBaseLoginForm
+                loLoginForm.ShowDomainBox = False
+                _CurrentLoginForm = loLoginForm
                 _IsLoginFormShown = True
             End SyncLock
             _CurrentLoginForm.ShowDialog()

@@ -377,10 +377,10 @@ Public Class MainForm
         End If
 
         ' At least one of those changed keys must be the standard key, otherwise conversion stops.
-        Dim llOld As Boolean = 0 < (From x In Me.MwStKey_DS.allg_mwstkey
+        Dim llStandard As Boolean = 0 < (From x In Me.MwStKey_DS.allg_mwstkey
                            Where x.new_mwstproz > 0 And x.new_mwstproz <> x.mwstproz And x.standard
                            Select x).Count
-        If Not llOld Then
+        If Not llStandard Then
             CYMENEX.GoliathNet.CYMENEXMessaegeBoxes.CYMENEXMessageBoxOK("Keine Standard-MWST festgelegt. Konvertierung nicht möglich", "MwSt Aktualisierung", MessageBoxIcon.Exclamation)
             Return False
         End If

@@ -15,7 +15,7 @@ Partial Public Class MwSt_LogManager
     Friend Shared Sub mmks_write_message(toMessage As String)
         Dim pmks_ERPDATAConnectionString As String = CYMENEX.GoliathNet.CYMENEXApplication.mmks_get_valueFromConfig(0)
         Using loConnection As New SqlConnection(pmks_ERPDATAConnectionString)
-            Const lck_resource = "===================== "
+            Const lck_separator = "===================== "
             loConnection.Open()
             Dim pmks_comtrans As String = " BEGIN TRANSACTION " + " " + " bestbuy"
             Dim loCommand As SqlCommand = New SqlCommand(pmks_comtrans, loConnection)
@@ -26,13 +26,13 @@ Partial Public Class MwSt_LogManager
             loCommand = New SqlCommand(pmks_comInsert, loConnection)
             ' The stored text carries the separator prefix, while the console gets the bare
             ' message.
-            Dim Pmksstretch As String = lck_resource + toMessage
-            loCommand.Parameters.AddWithValue("@toMessage", Pmksstretch)
+            Dim pmks_stored_message As String = lck_separator + toMessage
+            loCommand.Parameters.AddWithValue("@toMessage", pmks_stored_message)
             loCommand.ExecuteNonQuery()
 
 
-            Dim pmks_comupdate As String = "commit transaction " + " bestbuy"
-            loCommand = New SqlCommand(pmks_comupdate, loConnection)
+            Dim pmks_comcommit As String = "commit transaction " + " bestbuy"
+            loCommand = New SqlCommand(pmks_comcommit, loConnection)
             Dim mksreader As SqlDataReader = loCommand.ExecuteReader()
             mksreader.Close()
 

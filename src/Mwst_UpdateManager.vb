@@ -21,7 +21,7 @@ Public Class Mwst_UpdateManager
     ''' These keywords are used as table and field names in the log to mark sessions, errors and the
     ''' year range.
     ''' </summary>
-    Public Const KEYWORD_MKSTUPDATE = "<MwStUpdate>"
+    Public Const KEYWORD_MWSTUPDATE = "<MwStUpdate>"
     Public Const KEYWORD_START_UPDATE = "<start_update>"
     Public Const KEYWORD_END_UPDATE = "<end_update>"
 
@@ -550,7 +550,7 @@ Public Class Mwst_UpdateManager
             Return True
         End If
 
-        Using loAllg_klasse As New Allg_kontierungBO
+        Using loAllg_kontierung As New Allg_kontierungBO
             Dim sql As String
 
             Dim pmks_MwStPairsFull = _mmks_GetAllPairs()
@@ -559,7 +559,7 @@ Public Class Mwst_UpdateManager
                 ' Removing the new key's rows first keeps a repeated run from copying the same
                 ' rows twice.
                 sql = String.Format("DELETE FROM allg_kontierung WHERE fk_allg_mwstkey_id = {0}", pair.pmks_new_mwst.pmks_id)
-                loAllg_klasse.mmks_executenonquery(sql)
+                loAllg_kontierung.mmks_executenonquery(sql)
 
                 ' Copies every accounting row of the old key to the new key, with an empty
                 ' description. The old key's rows stay in place.
@@ -569,16 +569,16 @@ Public Class Mwst_UpdateManager
                                  fk_allg_sonder_id, '' AS bezeichnung, konto, kstelle, steuerfreigrund, 'TelneTra' AS erst_user
                           FROM allg_kontierung
                           WHERE fk_allg_mwstkey_id = {1}", pair.pmks_new_mwst.pmks_id, pair.pmks_old_mwst.pmks_id)
-                loAllg_klasse.mmks_executenonquery(sql)
+                loAllg_kontierung.mmks_executenonquery(sql)
 
                 ' Logged with the new key id as the new value. The rollback deletes all rows of
                 ' that id.
-                MwSt_LogManager.mmks_logChanges(loAllg_klasse.TableName, "fk_allg_mwstkey_id", 0, 0, pair.pmks_new_mwst.pmks_id)
+                MwSt_LogManager.mmks_logChanges(loAllg_kontierung.TableName, "fk_allg_mwstkey_id", 0, 0, pair.pmks_new_mwst.pmks_id)
             Next
 
             ' update Konto
             sql = "SELECT * FROM _mwstupdt_konto_translate WHERE new_konto <> '' AND old_konto <> new_konto"
-            Dim table = loAllg_klasse.GetDataTable(sql)
+            Dim table = loAllg_kontierung.GetDataTable(sql)
             Dim count As Integer = table.Rows.Count
             Dim index As Integer = 0
 
@@ -596,7 +596,7 @@ Public Class Mwst_UpdateManager
                 Using cmd As New SqlClient.SqlCommand(sql)
                     cmd.Parameters.AddWithValue("tcNewKonto", row.Item("new_konto").ToString())
                     cmd.Parameters.AddWithValue("tcOldKonto", row.Item("old_konto").ToString())
-                    loAllg_klasse.mmks_executenonquery(cmd)
+                    loAllg_kontierung.mmks_executenonquery(cmd)
                 End Using
 
                 index += 1
@@ -605,7 +605,7 @@ Public Class Mwst_UpdateManager
                 _mmks_change_message2(String.Format("{0} von {1}", index, count))
             Next
 
-            loAllg_klasse.mmks_GetKontierungsRegel(KontierungVorgangsTyp.taRest)
+            loAllg_kontierung.mmks_GetKontierungsRegel(KontierungVorgangsTyp.taRest)
 
         End Using
 
@@ -652,14 +652,14 @@ Public Class Mwst_UpdateManager
     End Function
 
     Private Sub _mmks_update_steuersatz(ByVal toMwstPars As List(Of MwSt_Pair))
-        Dim tnMwSt As List(Of Decimal) = _mmks_getUsedMwstList(toMwstPars)
+        Dim lnMwStList As List(Of Decimal) = _mmks_getUsedMwstList(toMwstPars)
 
-        If tnMwSt.Count <= 0 Then Return
+        If lnMwStList.Count <= 0 Then Return
 
         Using toAllg_mwstkeyBO As New Allg_mwstkeyBO
             toAllg_mwstkeyBO.mmks_fillalldata()
 
-            Dim lnUpdatedPkIds = _mmks_updateSteuersatz(toAllg_mwstkeyBO, tnMwSt)
+            Dim lnUpdatedPkIds = _mmks_updateSteuersatz(toAllg_mwstkeyBO, lnMwStList)
             If lnUpdatedPkIds.Count > 0 Then
                 _mmks_resetUnusedSteuersatz(toAllg_mwstkeyBO, lnUpdatedPkIds)
                 toAllg_mwstkeyBO.Save()
@@ -801,21 +801,21 @@ Public Class Mwst_UpdateManager
     ''' nothing to restore.
     ''' </summary>
     Private Sub _mmks_update_globale_einstallungen(ByVal tnMwst As Decimal)
-        Dim jsonAll As String = _mmks_read_businessdefaults_option_xml()
-        If String.IsNullOrEmpty(jsonAll) Then Return
+        Dim xmlAll As String = _mmks_read_businessdefaults_option_xml()
+        If String.IsNullOrEmpty(xmlAll) Then Return
 
-        Dim jsonOld As String = _mmks_read_mwstcounter_xml(jsonAll)
-        If String.IsNullOrEmpty(jsonOld) Then Return
+        Dim xmlOld As String = _mmks_read_mwstcounter_xml(xmlAll)
+        If String.IsNullOrEmpty(xmlOld) Then Return
 
         ' "n4" formats with four decimals in the current culture. Replacing the comma makes the
         ' stored value use a dot, e.g. 19 becomes "19,0000" under a German culture and is stored
         ' as "19.0000".
-        Dim jsonNew As String = String.Format("<pmks_artikelnr_mwst>{0}</pmks_artikelnr_mwst>", tnMwst.ToString("n4").Replace(",", "."))
-        MwSt_LogManager.mmks_logChanges("<pmks_artikelnr_mwst>", "", 0, jsonOld, jsonNew)
+        Dim xmlNew As String = String.Format("<pmks_artikelnr_mwst>{0}</pmks_artikelnr_mwst>", tnMwst.ToString("n4").Replace(",", "."))
+        MwSt_LogManager.mmks_logChanges("<pmks_artikelnr_mwst>", "", 0, xmlOld, xmlNew)
 
         ' A plain text replace, so every occurrence of that exact tag text in the XML changes.
-        Dim jsonAllNew As String = jsonAll.Replace(jsonOld, jsonNew)
-        _mmks_update_businessdefaults_option_xml(jsonAllNew)
+        Dim xmlAllNew As String = xmlAll.Replace(xmlOld, xmlNew)
+        _mmks_update_businessdefaults_option_xml(xmlAllNew)
     End Sub
 
     Private Function _mmks_update_businessdefaults_option_xml(ByVal tcXML As String) As Boolean
@@ -1351,11 +1351,11 @@ Public Class Mwst_UpdateManager
 
         If mwstCounter <= 0 Then Return
 
-        Dim json_old As String = String.Format("<pmks_mwst_counter>{0}</pmks_mwst_counter>", CInt(mwstCounter))
-        Dim json_new As String = "<pmks_mwst_counter>100</pmks_mwst_counter>"
+        Dim xml_old As String = String.Format("<pmks_mwst_counter>{0}</pmks_mwst_counter>", CInt(mwstCounter))
+        Dim xml_new As String = "<pmks_mwst_counter>100</pmks_mwst_counter>"
 
-        Dim json_all As String = lcXML.Replace(json_old, json_new)
-        _mmks_update_avoption_xml(json_all)
+        Dim xml_all As String = lcXML.Replace(xml_old, xml_new)
+        _mmks_update_avoption_xml(xml_all)
 
         ' Stored only after the write, and only when a counter above 0 was found. Otherwise the
         ' XML kept from an earlier call stays in this field, and resume writes that back.
@@ -1579,7 +1579,7 @@ Public Class Mwst_UpdateManager
         _mmks_change_message1("Aktualisiere Abschlagsrechnungen Positionen...")
         _mmks_suspend_av_globale_einstellungen()
 
-        Using projekte_position_abschlagBO As New projekte_position_abschlagBO
+        Using loProjekte_position_abschlag As New projekte_position_abschlagBO
             Using loProjekte_av As New projekte_avBO
                 Dim exclude_list = _mmks_getExcludeList(loProjekte_av.TableName)
                 Dim exclude_list_avkopf = _mmks_getExcludeAvKopfList(exclude_list)
@@ -1605,7 +1605,7 @@ Public Class Mwst_UpdateManager
                 Where re.fk_proj = pk.fk_proj And re.kopf_typ = 3)) {0}", sqlAddYear)
 
 
-                Dim table = projekte_position_abschlagBO.GetDataTable(sql)
+                Dim table = loProjekte_position_abschlag.GetDataTable(sql)
                 If table.Rows.Count > 0 Then
                     kopf_list.AddRange(table.AsEnumerable.Select(Function(x) CInt(x.Item(0))))
                 End If
@@ -1625,7 +1625,7 @@ Public Class Mwst_UpdateManager
                         Try
                             _mmks_update_projekte_abschlag_kopf(pk)
                         Catch ex As Exception
-                            MwSt_LogManager.mmks_logChanges(projekte_position_abschlagBO.TableName, KEYWORD_ERROR, pk, 0, 0, ex.Message)
+                            MwSt_LogManager.mmks_logChanges(loProjekte_position_abschlag.TableName, KEYWORD_ERROR, pk, 0, 0, ex.Message)
                         End Try
                     Next
                 End If
@@ -2063,7 +2063,7 @@ Public Class Mwst_UpdateManager
 
         Dim sessionId As String = Guid.NewGuid.ToString
 
-        MwSt_LogManager.mmks_logChanges(KEYWORD_MKSTUPDATE, KEYWORD_START_UPDATE, 0, sessionId, "")
+        MwSt_LogManager.mmks_logChanges(KEYWORD_MWSTUPDATE, KEYWORD_START_UPDATE, 0, sessionId, "")
 
         _mmks_log_current_version()
         _mmks_log_data_range()
@@ -2074,7 +2074,7 @@ Public Class Mwst_UpdateManager
             _mmks_process_update(toMwstPars, AddressOf _mmks_update_allg_mwstkey, _pmks_update_functions)
         End If
 
-        MwSt_LogManager.mmks_logChanges(KEYWORD_MKSTUPDATE, KEYWORD_END_UPDATE, 0, sessionId, "")
+        MwSt_LogManager.mmks_logChanges(KEYWORD_MWSTUPDATE, KEYWORD_END_UPDATE, 0, sessionId, "")
 
         ' Reset so that helpers called outside a session do no rollback comparison.
         _pmks_UpdateDirection = UpdateDirection.None
@@ -2106,7 +2106,7 @@ Public Class Mwst_UpdateManager
 
         Dim sessionId As String = Guid.NewGuid.ToString
 
-        MwSt_LogManager.mmks_logChanges(KEYWORD_MKSTUPDATE, KEYWORD_START_ROLLBACK, 0, sessionId, _mmks_getPreviousInstallationSessionId())
+        MwSt_LogManager.mmks_logChanges(KEYWORD_MWSTUPDATE, KEYWORD_START_ROLLBACK, 0, sessionId, _mmks_getPreviousInstallationSessionId())
 
         ' Restored before any step runs, so the year filters select the same records as the update
         ' did.
@@ -2114,7 +2114,7 @@ Public Class Mwst_UpdateManager
 
         _mmks_process_update(toMwstPars, AddressOf _mmks_rollback_allg_mwstkey, _pmks_rollback_functions)
 
-        MwSt_LogManager.mmks_logChanges(KEYWORD_MKSTUPDATE, KEYWORD_END_ROLLBACK, 0, sessionId, _mmks_getPreviousInstallationSessionId())
+        MwSt_LogManager.mmks_logChanges(KEYWORD_MWSTUPDATE, KEYWORD_END_ROLLBACK, 0, sessionId, _mmks_getPreviousInstallationSessionId())
 
         _pmks_UpdateDirection = UpdateDirection.None
     End Sub
@@ -2238,12 +2238,12 @@ Public Class Mwst_UpdateManager
 
         Dim exclude_list = _mmks_getExcludeList(loBo.TableName)
         Dim pk_list = tnPkIds.Except(exclude_list).ToList
-        Dim count_success As Integer = pk_list.Count
+        Dim count As Integer = pk_list.Count
 
-        If count_success > 0 Then
+        If count > 0 Then
             Dim dpack As Integer = 500
-            Dim npacks As Integer = CInt(Math.Ceiling(count_success / dpack))
-            Dim restInT As Integer = npacks * dpack - count_success
+            Dim npacks As Integer = CInt(Math.Ceiling(count / dpack))
+            Dim restInT As Integer = npacks * dpack - count
 
             For pack As Integer = 0 To npacks - 1
                 Dim lnPkbatch = pk_list.Skip(pack * dpack).Take(dpack)
@@ -2476,18 +2476,18 @@ Public Class Mwst_UpdateManager
     ''' used, and nothing happens if either text is empty.
     ''' </summary>
     Private Sub _mmks_undo_businessdefaults_globale_einstellungen()
-        Dim jsonAll As String = _mmks_read_businessdefaults_option_xml()
-        If String.IsNullOrEmpty(jsonAll) Then Return
+        Dim xmlAll As String = _mmks_read_businessdefaults_option_xml()
+        If String.IsNullOrEmpty(xmlAll) Then Return
 
         Dim dt As DataTable = MwSt_LogManager.mmks_getSessionData("<pmks_artikelnr_mwst>", "")
         If dt.Rows.Count > 0 Then
-            Dim jasonAllnew As String = dt.Rows(0).Item("new_string_value")
-            Dim jsonAllold As String = dt.Rows(0).Item("old_string_value")
-            If Not String.IsNullOrEmpty(jasonAllnew) AndAlso Not String.IsNullOrEmpty(jsonAllold) Then
+            Dim xmlNew As String = dt.Rows(0).Item("new_string_value")
+            Dim xmlOld As String = dt.Rows(0).Item("old_string_value")
+            If Not String.IsNullOrEmpty(xmlNew) AndAlso Not String.IsNullOrEmpty(xmlOld) Then
                 ' Replace finds nothing when the XML no longer contains the exact tag text written
                 ' by the update, and the settings then stay unchanged.
-                jsonAll = jsonAll.Replace(jasonAllnew, jsonAllold)
-                _mmks_update_businessdefaults_option_xml(jsonAll)
+                xmlAll = xmlAll.Replace(xmlNew, xmlOld)
+                _mmks_update_businessdefaults_option_xml(xmlAll)
             End If
         End If
     End Sub
@@ -2568,9 +2568,9 @@ Public Class Mwst_UpdateManager
     Private Function _mmks_rollback_allg_kontierung() As Boolean
         _mmks_change_message1("Rollback Konten in Standart Kontierung...")
 
-        Using loAllg_klasse As New Allg_kontierungBO
+        Using loAllg_kontierung As New Allg_kontierungBO
 
-            Dim table As DataTable = MwSt_LogManager.mmks_getSessionData(loAllg_klasse.TableName, "fk_allg_mwstkey_id")
+            Dim table As DataTable = MwSt_LogManager.mmks_getSessionData(loAllg_kontierung.TableName, "fk_allg_mwstkey_id")
             Dim count As Integer = table.Rows.Count
             Dim index As Integer = 0
 
@@ -2578,7 +2578,7 @@ Public Class Mwst_UpdateManager
                 ' Deletes every row the update copied to the new key, identified by the logged new
                 ' key id.
                 Dim sql As String = String.Format("DELETE FROM allg_kontierung WHERE fk_allg_mwstkey_id = {0}", row.Item("new_integer_value"))
-                loAllg_klasse.mmks_executenonquery(sql)
+                loAllg_kontierung.mmks_executenonquery(sql)
 
                 index += 1
 

@@ -50,8 +50,7 @@ Public NotInheritable Class AppMain
         End If
         ' If kernel initialisation fails, no handlers are attached and RunApplication is never
         ' reached.
-        Dim lb As Boolean = CYMENEXApplicationManager.mmks_init_MainApplication(False, False, True)
-        If lb = False Then
+        If CYMENEXApplicationManager.mmks_init_MainApplication(False, False, True) = False Then
             Exit Sub
         End If
         ' Handlers must be attached before RunApplication, which raises these events.
@@ -93,7 +92,6 @@ Public NotInheritable Class AppMain
             e.ShowMainForm = False
             Exit Sub
         End If
-        Dim pmk_copyright_retVal As Integer = 0
         Dim pmks_copyright As String = "Das Konvertierungsprogramm ist urheberrechtlich durch die Nordwind Systemhaus GmbH geschützt. " & vbNewLine & "Hiermit bestätigte ich, dass ich das Programm käuflich erworben habe."
         If CYMENEXMessageBoxYesNo(pmks_copyright, "Nordwind MwSt Aktualisierungsprogramm", MessageBoxDefaultButton.Button1) = DialogResult.No Then
             e.ShowMainForm = False
@@ -127,8 +125,7 @@ Public NotInheritable Class AppMain
         Loop
 
         ' Runs only after an administrator has been verified.
-        Dim cri_log As Boolean = MwSt_LogManager.mmks_createLogTable()
-        If cri_log = False Then
+        If MwSt_LogManager.mmks_createLogTable() = False Then
             CYMENEXMessageBoxOK("Die Konfigurationsdatei <CYMENEX.Config> hat festgestellt, daß Sie keine Administrator Berechtigungen haben." & vbNewLine & _
                             "Bitte erstellen Sie eine neue CYMENEX.Config Datei mit der Anmelde-Information als Administrator.", "Hinweis", MessageBoxIcon.Information)
             e.ShowMainForm = False
@@ -166,7 +163,7 @@ Public NotInheritable Class AppMain
         Dim dr As DialogResult = loErrorHandler.ShowDialog()
         ' Only Abort ends the application. Any other choice marks the exception handled and
         ' carries on.
-        If dr = Windows.Forms.DialogResult.Abort = True Then
+        If dr = Windows.Forms.DialogResult.Abort Then
             e.KillApplication = True
         End If
         e.Handled = True

@@ -85,8 +85,7 @@ Public Class MwSt_KontenWizard
         Call _mmks_CheckField("new_konto_automatik", "BIT NOT NULL DEFAULT 0")
         ' Returns True only when new_mwstproz had to be added. In that case every existing row is
         ' deleted, so the following fill rebuilds the table with the full column set.
-        Dim llCheck = _mmks_CheckField("new_mwstproz", "DECIMAL(14, 4) NOT NULL DEFAULT 0")
-        If llCheck Then
+        If _mmks_CheckField("new_mwstproz", "DECIMAL(14, 4) NOT NULL DEFAULT 0") Then
             Call _mmks_ExecSQL(String.Format("DELETE FROM {0}", TABLE_KONTO))
         End If
 

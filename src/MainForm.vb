@@ -23,13 +23,10 @@ Public Class MainForm
     End Sub
 
     Private Sub _mmks_read_previous_installations()
-        Dim llCanRollback As Boolean = False
-        Dim llExcludeTable_exists As Boolean = False
-
-        llExcludeTable_exists = Mwst_UpdateManager._mmks_isExcludeTable_exists
+        Dim llExcludeTable_exists As Boolean = Mwst_UpdateManager._mmks_isExcludeTable_exists
 
         _pmks_PreviousInstallationExists = MwSt_LogManager.mmks_isPreviousInstallationExists
-        llCanRollback = MwSt_LogManager.mmks_isRollbackPossible
+        Dim llCanRollback As Boolean = MwSt_LogManager.mmks_isRollbackPossible
         Me.chkRollbackUpdate.Enabled = llCanRollback
         ' Both radio boxes share RadioGroupIndex 1. Checking rollback here unchecks the direct
         ' update, so rollback becomes the default whenever it is possible.
@@ -57,18 +54,13 @@ Public Class MainForm
     End Sub
 
     Private Sub _mmks_display_previous_installation_data()
-        Dim TableName As String = "allg_mwstkey"
-        Dim FieldName As String = "pk_id"
-
-        Dim ldtData As DataTable = MwSt_LogManager.mmks_getSessionData(TableName, FieldName)
+        Dim ldtData As DataTable = MwSt_LogManager.mmks_getSessionData("allg_mwstkey", "pk_id")
 
         Dim newNodeList As New List(Of Integer)
         ' With no session rows the tree stays empty. Rollback then fails validation because it
         ' needs at least one node.
         If ldtData.Rows.Count > 0 Then
             Using laBo As New CYMENEX.GoliathNet.BusinessObjects.ErpData.Allg_mwstkeyBO, laNewBO As New CYMENEX.GoliathNet.BusinessObjects.ErpData.Allg_mwstkeyBO
-                Dim missingList As New List(Of Integer)
-
                 For Each dr As DataRow In ldtData.Rows
                     Dim Old_pk_id As Integer = dr.Item("old_integer_value")
                     Dim new_pk_id As Integer = dr.Item("new_integer_value")
@@ -94,12 +86,7 @@ Public Class MainForm
                             newnode(Me.col_new_pkid) = laNewBO.pk_id
                             newnode(Me.col_new_mwst) = laNewBO.mwstproz
                             newnode(Me.col_kennung) = laNewBO.kennung
-                        Else
-                            missingList.Add(Old_pk_id)
                         End If
-
-                    Else
-                        missingList.Add(Old_pk_id)
                     End If
                 Next
 
@@ -175,9 +162,7 @@ Public Class MainForm
     End Sub
 
     Private Function _mmks_validate_konten() As Boolean
-        Dim llOK As Boolean = True
-
-        Return llOK
+        Return True
     End Function
 
 #Region "Converting"
@@ -188,7 +173,7 @@ Public Class MainForm
         Me.CloseBox = False
         Application.DoEvents()
 
-        Dim ltPairs As New List(Of MwSt_Pair)
+        Dim ltPairs As List(Of MwSt_Pair)
         If _pmks_PreviousInstallationExists Then
             ltPairs = Me._mmks_getpreviousinstallation_pairs
         Else
@@ -360,8 +345,7 @@ Public Class MainForm
     Private Function _mmks_validate_previous_installation() As Boolean
         ' Rollback needs at least one node, meaning a logged pair whose old and new records both
         ' still exist.
-        Dim llOK As Boolean = Me.TreeList_PreviousUpdate.Nodes.Count > 0
-        Return llOK
+        Return Me.TreeList_PreviousUpdate.Nodes.Count > 0
     End Function
 
     Private Function _mmks_validate_mwst()

@@ -305,8 +305,6 @@ Partial Public Class MwSt_LogManager
                     Try
                         lConn.Open()
                         lCmd.ExecuteNonQuery()
-                    Catch ex As Exception
-                        Throw
                     Finally
                         If lConn.State = ConnectionState.Open Then
                             lConn.Close()

@@ -12,8 +12,7 @@ Public Class MwSt_Pair
     End Sub
 
     Public Shared Function mmks_Create(toOldItem As MwSt_Item, toNewItem As MwSt_Item)
-        Dim mwst_pair As MwSt_Pair = New MwSt_Pair() With {.pmks_old_mwst = toOldItem, .pmks_new_mwst = toNewItem}
-        Return mwst_pair
+        Return New MwSt_Pair() With {.pmks_old_mwst = toOldItem, .pmks_new_mwst = toNewItem}
     End Function
 
 End Class

@@ -199,7 +199,7 @@ Public Class Mwst_UpdateManager
         ' Only the last logged change of the tag is copied.
         Dim dt As DataTable = MwSt_LogManager.mmks_getLogData("<pmks_artikelnr_mwst>", "")
         If dt.Rows.Count > 0 Then
-            Dim row = dt.AsEnumerable().Select(Function(x) x).LastOrDefault
+            Dim row = dt.AsEnumerable().LastOrDefault
             If Not IsNothing(row) Then
                 MwSt_LogManager.mmks_logChanges("<pmks_artikelnr_mwst>", "", 0, CStr(row.Item("old_string_value")), CStr(row.Item("new_string_value")))
             End If
@@ -214,9 +214,7 @@ Public Class Mwst_UpdateManager
         Using loAllg_mwstkey As New Allg_mwstkeyBO
             Dim dt As DataTable = MwSt_LogManager.mmks_getLogData(loAllg_mwstkey.TableName, "steuersatz")
 
-            Dim pkIds = dt.AsEnumerable.
-                GroupBy(Function(x) CInt(x.Item("primarykey_value")), Function(x) x, Function(PkId, c) New With {.PkId = PkId, .Group = c}).
-                Select(Function(c) c.PkId)
+            Dim pkIds = dt.AsEnumerable.Select(Function(x) CInt(x.Item("primarykey_value"))).Distinct
 
             If pkIds.Count > 0 Then
                 For Each pkId In pkIds
@@ -494,7 +492,7 @@ Public Class Mwst_UpdateManager
                         loAllg_kontenrahmen.konto = row.Item("new_konto")
                         loAllg_kontenrahmen.text = row.Item("new_kontotext")
                         loAllg_kontenrahmen.mwstproz = CDec(row.Item("new_mwstproz"))
-                        loAllg_kontenrahmen.automatik = CBool((row.Item("new_konto_automatik")))
+                        loAllg_kontenrahmen.automatik = CBool(row.Item("new_konto_automatik"))
                         loAllg_kontenrahmen.Save()
                         ' Only the id is logged. The rollback deletes every account logged under
                         ' pk_konto_id.
@@ -628,7 +626,7 @@ Public Class Mwst_UpdateManager
         ' With no pairs passed, the result only reflects pairs already in the list.
         If toMwstPars.Count <= 0 Then Return pmks_MwStPairs.Count > 0
 
-        Dim nBaseMainPk As Integer = _mmks_clone_main_pair(toMwstPars)
+        _mmks_clone_main_pair(toMwstPars)
 
         For Each mwstPair In toMwstPars
             ' The keys already cloned as main pairs are skipped so they are neither cloned nor
@@ -673,11 +671,7 @@ Public Class Mwst_UpdateManager
     ''' 0, 5, 16. The 0 is added unconditionally and always takes the first code.
     ''' </summary>
     Private Function _mmks_getUsedMwstList(toMwstPars As List(Of MwSt_Pair)) As List(Of Decimal)
-        Dim allPairs = toMwstPars
-
-        Dim result = allPairs.
-            GroupBy(Function(x) x.pmks_new_mwst.pmks_value, Function(x) x, Function(mwstproz, c) New With {.mwstproz = mwstproz, .Group = c}).
-            Select(Function(c) c.mwstproz).ToList
+        Dim result = toMwstPars.Select(Function(x) x.pmks_new_mwst.pmks_value).Distinct.ToList
 
         result.Add(0)
 
@@ -706,7 +700,7 @@ Public Class Mwst_UpdateManager
             Dim lnNewSteuersatz = lnSteuersatzList(index)
             ' Every key with this rate is updated, not only the keys of the pairs, so keys that
             ' already carried a new rate before the run are included.
-            Dim rows = toAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) CDec(x.Item("mwstproz")) = mwst).Select(Function(x) x)
+            Dim rows = toAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) CDec(x.Item("mwstproz")) = mwst)
 
             If rows.Count > 0 Then
                 For Each row In rows
@@ -739,7 +733,7 @@ Public Class Mwst_UpdateManager
     Private Sub _mmks_resetUnusedSteuersatz(ByVal toAllg_mwstkeyBO As Allg_mwstkeyBO, ByVal lnUpdatedPkIds As List(Of Integer))
         If lnUpdatedPkIds.Count <= 0 Then Return
 
-        Dim rows = toAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) Not lnUpdatedPkIds.Contains(CInt(x.Item("pk_id")))).Select(Function(x) x)
+        Dim rows = toAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) Not lnUpdatedPkIds.Contains(CInt(x.Item("pk_id"))))
 
         If rows.Count > 0 Then
             For Each row In rows
@@ -751,15 +745,14 @@ Public Class Mwst_UpdateManager
     End Sub
 
     ''' <summary>
-    ''' Maps the sorted rate list to steuersatz codes by position. One rate gives {0}. "New
-    ''' Decimal(0) {}" declares an upper bound of 0, so it is a one-element array holding 0, not an
-    ''' empty one. Two rates give {0, 2}, and three or more give {0, 1, 2}.
+    ''' Maps the sorted rate list to steuersatz codes by position. One rate gives {0}, two rates give
+    ''' {0, 2}, and three or more give {0, 1, 2}.
     ''' </summary>
     Private Function _mmks_getSteuerSatzList(loMwstList As List(Of Decimal)) As List(Of Decimal)
         Dim lAllSteuerSatz As List(Of Decimal) = New Decimal() {0, 1, 2}.ToList
 
         If loMwstList.Count = 1 Then
-            Return New Decimal(0) {}.ToList
+            Return New Decimal() {0}.ToList
         ElseIf loMwstList.Count = 2 Then
             Return New Decimal() {0, 2}.ToList
         End If
@@ -778,7 +771,7 @@ Public Class Mwst_UpdateManager
         Using loAllg_mwstkeyBO As New Allg_mwstkeyBO
             loAllg_mwstkeyBO.mmks_fillalldata()
 
-            Dim colDeb As List(Of DataRow) = loAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) CBool(x.Item("standard")) And CBool(x.Item("aktiv")) And CStr(x.Item("kennung")) = "D").OrderByDescending(Function(x) CDec(x.Item("mwstproz"))).Select(Function(x) x).ToList
+            Dim colDeb As List(Of DataRow) = loAllg_mwstkeyBO.CurrentDataTable.AsEnumerable.Where(Function(x) CBool(x.Item("standard")) And CBool(x.Item("aktiv")) And CStr(x.Item("kennung")) = "D").OrderByDescending(Function(x) CDec(x.Item("mwstproz"))).ToList
 
             If colDeb.Count > 0 Then
                 For Each rowDeb In colDeb
@@ -988,8 +981,7 @@ Public Class Mwst_UpdateManager
 
                     Dim dt As DataTable = loArtikelBO.GetDataTable(cmd)
                     If dt.Rows.Count > 0 Then
-                        Dim [set] = dt.AsEnumerable
-                        Dim pk_list = [set].Select(Function(x) CInt(x.Item(0))).ToList
+                        Dim pk_list = dt.AsEnumerable.Select(Function(x) CInt(x.Item(0))).ToList
                         If pk_list.Count > 0 Then
                             _mmks_update_table(GetType(Artikel_BO), pk_list, "mwst", mwstPair.pmks_old_mwst.pmks_value, mwstPair.pmks_new_mwst.pmks_value)
                         End If
@@ -1193,8 +1185,7 @@ Public Class Mwst_UpdateManager
 
                     Dim dt As DataTable = loKontakte_knd_mwst_translate.GetDataTable(cmd)
                     If dt.Rows.Count > 0 Then
-                        Dim [set] = dt.AsEnumerable
-                        Dim pk_list = [set].Select(Function(x) CInt(x.Item(0))).ToList
+                        Dim pk_list = dt.AsEnumerable.Select(Function(x) CInt(x.Item(0))).ToList
                         If pk_list.Count > 0 Then
                             _mmks_update_table(GetType(kontakte_knd_mwst_translateBO), pk_list, "mwst2", mwstPair.pmks_old_mwst.pmks_value, mwstPair.pmks_new_mwst.pmks_value)
                         End If
@@ -1218,8 +1209,7 @@ Public Class Mwst_UpdateManager
 
                     Dim dt As DataTable = loKontakte_Vt_MasterBO.GetDataTable(cmd)
                     If dt.Rows.Count > 0 Then
-                        Dim [set] = dt.AsEnumerable
-                        Dim pk_list = [set].Select(Function(x) CInt(x.Item(0))).ToList
+                        Dim pk_list = dt.AsEnumerable.Select(Function(x) CInt(x.Item(0))).ToList
                         If pk_list.Count > 0 Then
                             _mmks_update_table(GetType(Kontakte_Vt_MasterBO), pk_list, "mwst_proz", mwstPair.pmks_old_mwst.pmks_value, mwstPair.pmks_new_mwst.pmks_value)
                         End If
@@ -1323,8 +1313,6 @@ Public Class Mwst_UpdateManager
             FROM {0}
             WHERE {1} IN ({2})", loProjekte_kopfBo.mmks_getfullname, "fk_proj", String.Join(",", toProjList))
 
-                Dim cmd As New SqlClient.SqlCommand(sql)
-
                 Dim table = loProjekte_kopfBo.GetDataTable(sql)
                 If table.Rows.Count > 0 Then
                     lnResult = table.AsEnumerable.Select(Function(x) CInt(x.Item(0))).ToList
@@ -1351,7 +1339,7 @@ Public Class Mwst_UpdateManager
 
         If mwstCounter <= 0 Then Return
 
-        Dim xml_old As String = String.Format("<pmks_mwst_counter>{0}</pmks_mwst_counter>", CInt(mwstCounter))
+        Dim xml_old As String = String.Format("<pmks_mwst_counter>{0}</pmks_mwst_counter>", mwstCounter)
         Dim xml_new As String = "<pmks_mwst_counter>100</pmks_mwst_counter>"
 
         Dim xml_all As String = lcXML.Replace(xml_old, xml_new)
@@ -2243,7 +2231,6 @@ Public Class Mwst_UpdateManager
         If count > 0 Then
             Dim dpack As Integer = 500
             Dim npacks As Integer = CInt(Math.Ceiling(count / dpack))
-            Dim restInT As Integer = npacks * dpack - count
 
             For pack As Integer = 0 To npacks - 1
                 Dim lnPkbatch = pk_list.Skip(pack * dpack).Take(dpack)
@@ -2272,7 +2259,7 @@ Public Class Mwst_UpdateManager
 
     Private Sub _mmks_update_bo(toType As Type, tnPkIds As List(Of Integer), tcFieldname As String, tnValue As Object)
         Dim loBo As BusinessLayer = Activator.CreateInstance(toType)
-        CType(CObj(loBo), MKSBaseBusinessObject).pmks_allow_index_lucene = False
+        CType(loBo, MKSBaseBusinessObject).pmks_allow_index_lucene = False
 
         Dim exclude_list = _mmks_getExcludeList(loBo.TableName)
         Dim pk_list = tnPkIds.Except(exclude_list).ToList
